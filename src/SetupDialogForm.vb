@@ -55,29 +55,30 @@ Public Class SetupDialogForm
         If m_longitude < 0 Then lo4val = "W" Else lo4val = "E"
         If m_latitude < 0 Then la4val = "S" Else la4val = "N"
 
-        ' Splits decimal degrees into degrees, minutes and seconds. For example 2.5125 gives 2,
-        ' then 0.5125 × 60 = 30.75 so 30 minutes, then 0.75 × 60 = 45 seconds.
-        lo1val = Math.Abs(Math.Floor(m_longitude))
-        lo2val = Math.Abs(Math.Floor((m_longitude - Math.Floor(m_longitude)) * 60))
+        ' Splits the absolute value of decimal degrees into degrees, minutes and seconds, the sign
+        ' being shown by W and S. For example 2.5125 gives 2, then 0.5125 × 60 = 30.75 so 30
+        ' minutes, then 0.75 × 60 = 45 seconds; -2.5125 gives the same with W.
+        lo1val = Math.Floor(Math.Abs(m_longitude))
+        lo2val = Math.Floor((Math.Abs(m_longitude) - Math.Floor(Math.Abs(m_longitude))) * 60)
         If lo2val >= 60 Then
             lo2val = lo2val - 60
             lo1val = lo1val + 1
         End If
         ' Assigning to an Integer rounds, so seconds can come out as 60. This carries that into
         ' the minutes.
-        lo3val = Math.Abs((m_longitude - Math.Floor(m_longitude)) * 60 - lo2val) * 60
+        lo3val = Math.Abs((Math.Abs(m_longitude) - Math.Floor(Math.Abs(m_longitude))) * 60 - lo2val) * 60
         If lo3val >= 60 Then
             lo3val = lo3val - 60
             lo2val = lo2val + 1
         End If
 
-        la1val = Math.Abs(Math.Floor(m_latitude))
-        la2val = Math.Abs(Math.Floor((m_latitude - Math.Floor(m_latitude)) * 60))
+        la1val = Math.Floor(Math.Abs(m_latitude))
+        la2val = Math.Floor((Math.Abs(m_latitude) - Math.Floor(Math.Abs(m_latitude))) * 60)
         If la2val >= 60 Then
             la2val = la2val - 60
             la1val = la1val + 1
         End If
-        la3val = Math.Abs((m_latitude - Math.Floor(m_latitude)) * 60 - la2val) * 60
+        la3val = Math.Abs((Math.Abs(m_latitude) - Math.Floor(Math.Abs(m_latitude))) * 60 - la2val) * 60
         If la3val >= 60 Then
             la3val = la3val - 60
             la2val = la2val + 1

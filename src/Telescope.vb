@@ -708,12 +708,15 @@ Public ReadOnly Property SiderealTime() As Double Implements ITelescope.Sidereal
         ' Converts degrees to hours at 15° per hour: 15° east adds 1 h, and 30° west subtracts
         ' 2 h.
         SA += m_longitude / 15
-        ' Folds the sum back by one day on each side.
+        ' Folds a negative sum back by one day, and a sum above 24 h back by as many days as it
+        ' takes, as the setup window's Heure_Siderale does.
         If SA < 0 Then
             SA += 24
         End If
 
-        If SA > 24 Then SA -= 24
+        While SA > 24
+            SA -= 24
+        End While
         HSL = SA
         TraceProc("SiderealTime", HSL.ToString)
         Return HSL
