@@ -35,8 +35,9 @@ Module Harness
     End Function
 
     ''' <summary>
-    ''' Runs Action while a Windows Forms timer on this thread answers each window that opens:
-    ''' Answer gets it (by default the user reads it and closes it). Returns the texts of the windows.
+    ''' Runs Action while a Windows Forms timer on this thread answers each window that opens: a
+    ''' message box is read and closed, any other window goes to Answer (closed when there is none).
+    ''' Returns the texts of the windows.
     ''' </summary>
     Function Answering(ByVal Action As Action, Optional ByVal Answer As Action(Of Form) = Nothing) As List(Of String)
         Dim Texts As New List(Of String)
