@@ -65,11 +65,12 @@ Public Class SetupDialogForm
             lo1val = lo1val + 1
         End If
         ' Assigning to an Integer rounds, so seconds can come out as 60. This carries that into
-        ' the minutes.
+        ' the minutes, and 60 minutes on into the degrees.
         lo3val = Math.Abs((Math.Abs(m_longitude) - Math.Floor(Math.Abs(m_longitude))) * 60 - lo2val) * 60
         If lo3val >= 60 Then
             lo3val = lo3val - 60
             lo2val = lo2val + 1
+            If lo2val >= 60 Then lo2val = lo2val - 60 : lo1val = lo1val + 1
         End If
 
         la1val = Math.Floor(Math.Abs(m_latitude))
@@ -82,6 +83,7 @@ Public Class SetupDialogForm
         If la3val >= 60 Then
             la3val = la3val - 60
             la2val = la2val + 1
+            If la2val >= 60 Then la2val = la2val - 60 : la1val = la1val + 1
         End If
 
         ' Affichage des coordonnées
@@ -122,6 +124,12 @@ Public Class SetupDialogForm
         m_latitude = oldLatitude
         Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Close()
+    End Sub
+
+    Private Sub SetupDialogForm_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        ' The window's close button ends the dialog without OK or Cancel, so the clock thread is
+        ' stopped here too.
+        trdclock.Abort(0)
     End Sub
 
     Private Sub ShowAscomWebPage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click, PictureBox1.DoubleClick
@@ -390,10 +398,12 @@ Public Class SetupDialogForm
             Call Heure_Siderale(d)
             TSH = Math.Floor(HSL)
             TSM = Math.Floor((HSL - Math.Floor(HSL)) * 60)
-            TSS = ((HSL - Math.Floor(HSL)) * 60 - TSM) * 60
-            LabGMT.Text = Format(d.Hour, "00") & " : " & Format(d.Minute, "00") & " : " & Format(d.Second, "00")
-            LabJJ.Text = JD2
-            LabHSL.Text = Format(TSH, "00") & " : " & Format(TSM, "00") & " : " & Format(TSS, "00")
+            ' Seconds are truncated like the minutes, so that they never show as 60.
+            TSS = Math.Floor(((HSL - Math.Floor(HSL)) * 60 - TSM) * 60)
+            ' The labels belong to the window's thread, which sets them while this thread waits.
+            Me.Invoke(New MethodInvoker(Sub() LabGMT.Text = Format(d.Hour, "00") & " : " & Format(d.Minute, "00") & " : " & Format(d.Second, "00")))
+            Me.Invoke(New MethodInvoker(Sub() LabJJ.Text = JD2))
+            Me.Invoke(New MethodInvoker(Sub() LabHSL.Text = Format(TSH, "00") & " : " & Format(TSM, "00") & " : " & Format(TSS, "00")))
             Polaris = 2 + 31 / 60 + 48.7 / 3600 'Value for 2010
             ' Hour angle is local sidereal time minus right ascension. Adding 24 keeps it in 0 to
             ' 24 hours.
@@ -401,8 +411,8 @@ Public Class SetupDialogForm
             If Polaris < 0.0 Then Polaris = Polaris + 24.0
             TSH = Math.Floor(Polaris)
             TSM = Math.Floor((Polaris - Math.Floor(Polaris)) * 60)
-            TSS = ((Polaris - Math.Floor(Polaris)) * 60 - TSM) * 60
-            LabPOL.Text = Format(TSH, "00") & " : " & Format(TSM, "00") & " : " & Format(TSS, "00")
+            TSS = Math.Floor(((Polaris - Math.Floor(Polaris)) * 60 - TSM) * 60)
+            Me.Invoke(New MethodInvoker(Sub() LabPOL.Text = Format(TSH, "00") & " : " & Format(TSM, "00") & " : " & Format(TSS, "00")))
 lappsleep:
             Sleep(50)
         End While

@@ -653,6 +653,7 @@ Public Sub SetupDialog() Implements ITelescope.SetupDialog
         SetValue(m_RegKey, m_RegVal_Trace, m_Trace)
     End If
     m_tracelog = F.m_tracelog
+    F.Dispose()
 End Sub
 
 Public Property SideOfPier() As PierSide Implements ITelescope.SideOfPier

@@ -209,6 +209,16 @@ Public Class DriverTests
         Assert.Equal(-5.5, Driver.SiteLongitude)
         Assert.Equal(33.75, Driver.SiteLatitude)
         Assert.Equal(-5.5, CDbl(Stored("Longitude")))
+        Dim Clock As New List(Of Integer)
+        Setup(Driver, Sub(Window)
+                          AddHandler Find(Of Control)(Window, "LabHSL").TextChanged, Sub() Clock.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+                          Until(Function() Clock.Count > 0)
+                          Window.Close()
+                      End Sub)
+        Dim Ticks As Integer = Clock.Count
+        Until(Function() Clock.Count > Ticks, 2)
+        Assert.Equal(Ticks, Clock.Count)
+        Assert.All(Clock, Sub(Id) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, Id))
     End Sub
 
     <Fact>

@@ -88,11 +88,13 @@ Module Harness
     End Sub
 
     ''' <summary>
-    ''' Waits until Condition holds, for five seconds at most.
+    ''' Waits until Condition holds, for five seconds at most, while this thread's windows go on
+    ''' answering their messages.
     ''' </summary>
     Function Until(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 5) As Boolean
         Dim Limit As Date = Date.Now.AddSeconds(Seconds)
         Do Until Condition() Or Date.Now > Limit
+            Application.DoEvents()
             Threading.Thread.Sleep(10)
         Loop
         Return Condition()
