@@ -110,15 +110,21 @@ Class Relays
     Implements IDisposable
 
     Private ReadOnly Output As New StringWriter
+    Private ReadOnly Writer As TextWriter = TextWriter.Synchronized(Output)
     Private ReadOnly Saved As TextWriter = Console.Out
 
     Sub New()
-        Console.SetOut(TextWriter.Synchronized(Output))
+        Console.SetOut(Writer)
     End Sub
 
     Function Writes() As List(Of (Device As String, Ms As Long, Lines As Integer))
         Dim Found As New List(Of (Device As String, Ms As Long, Lines As Integer))
-        For Each Line As Match In Regex.Matches(Output.ToString(), "^(.+) (\d+) ms 0x([0-9A-F]{2})\r?$", RegexOptions.Multiline)
+        Dim Text As String
+        ' The synchronized writer holds its own lock while it writes.
+        SyncLock Writer
+            Text = Output.ToString()
+        End SyncLock
+        For Each Line As Match In Regex.Matches(Text, "^(.+) (\d+) ms 0x([0-9A-F]{2})\r?$", RegexOptions.Multiline)
             Found.Add((Line.Groups(1).Value, CLng(Line.Groups(2).Value), Convert.ToInt32(Line.Groups(3).Value, 16)))
         Next
         Return Found
