@@ -905,9 +905,7 @@ End Property
 Public Property UTCDate() As Date Implements ITelescope.UTCDate
     Get
         TraceProc("UTCDate", "")
-        Dim utcNowDate As DateTime
-        utcNowDate = DateTime.UtcNow
-        Return utcNowDate
+        Return DateTime.UtcNow
     End Get
     Set(ByVal Value As Date)
         TraceProc("UTCDate", Value.ToString)
