@@ -250,7 +250,7 @@ Public Class SetupDialogForm
         Dim y As Integer
         Try
             ' Writing 0 clears every direction bit, which stops all motors.
-            y = D2XX_Unit_NET.FT_Write_Bytes(D2XX_Unit_NET.FT_Handle, CType(0, Byte), 1, lpBytesWritten)
+            y = D2XX_Unit_NET.FT_Write_Bytes(D2XX_Unit_NET.FT_Handle, 0, 1, lpBytesWritten)
             If y <> 0 Then m_Connected = False
         Catch ex As Exception
             m_Connected = False
