@@ -354,7 +354,7 @@ Public Property Connected() As Boolean Implements ITelescope.Connected
         Dim FI As Integer
 
         Dim FT_Device_String_Buffer As String
-        Dim StartCode As Integer
+        Dim nbytes As Integer
         ' Connecting scans every FTDI device by index and opens the first whose description
         ' matches a known one.
         If Value Then
@@ -406,15 +406,15 @@ Public Property Connected() As Boolean Implements ITelescope.Connected
                                 ' Switches each direction line on for 300 ms in turn (east
                                 ' 0x10, south 0x40, west 0x20, north 0x80), then writes 0 so
                                 ' no relay is left engaged.
-                                FT_Write_Bytes(FT_Handle, 16, 1, StartCode)
+                                FT_Write_Bytes(FT_Handle, 16, 1, nbytes)
                                 Sleep(300)
-                                FT_Write_Bytes(FT_Handle, 64, 1, StartCode)
+                                FT_Write_Bytes(FT_Handle, 64, 1, nbytes)
                                 Sleep(300)
-                                FT_Write_Bytes(FT_Handle, 32, 1, StartCode)
+                                FT_Write_Bytes(FT_Handle, 32, 1, nbytes)
                                 Sleep(300)
-                                FT_Write_Bytes(FT_Handle, 128, 1, StartCode)
+                                FT_Write_Bytes(FT_Handle, 128, 1, nbytes)
                                 Sleep(300)
-                                FT_Write_Bytes(FT_Handle, 0, 1, StartCode)
+                                FT_Write_Bytes(FT_Handle, 0, 1, nbytes)
                                 MsgBox("Interface USB-Guider branchée et fonctionnelle (" & FI & ")")
                                 m_Connected = True
                             Case Else
