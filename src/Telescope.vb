@@ -375,12 +375,12 @@ Public Property Connected() As Boolean Implements ITelescope.Connected
                 FT_Device_String_Buffer = Space(64)
                 ' Only the second query's string is kept. The first one just has to succeed
                 ' for index FI.
-                FT_Status = FT_GetDeviceString(FI, FT_Device_String_Buffer, &H40000001)
+                FT_Status = FT_GetDeviceString(FI, FT_Device_String_Buffer, FT_LIST_BY_INDEX Or FT_OPEN_BY_SERIAL_NUMBER)
                 If FT_Status <> FT_OK Then
                     FI = FI + 1
                 Else
                     FT_Device_String_Buffer = Space(64)
-                    FT_Status = FT_GetDeviceString(FI, FT_Device_String_Buffer, &H40000002)
+                    FT_Status = FT_GetDeviceString(FI, FT_Device_String_Buffer, FT_LIST_BY_INDEX Or FT_OPEN_BY_DESCRIPTION)
                     If FT_Status <> FT_OK Then
                         FI = FI + 1
                     Else

@@ -12,14 +12,14 @@ Namespace ASCOM.UsbGuider
 
         Public Const FT_OK As Integer = 0
         Public Const FT_LIST_NUMBER_ONLY As Integer = &H80000000
+        Public Const FT_OPEN_BY_SERIAL_NUMBER As Integer = 1
         Public Const FT_OPEN_BY_DESCRIPTION As Integer = 2
+        Public Const FT_LIST_BY_INDEX As Integer = &H40000000
 
         Private Const FT_INVALID_HANDLE As Integer = 1
         Private Const FT_DEVICE_NOT_FOUND As Integer = 2
         Private Const FT_IO_ERROR As Integer = 4
         Private Const FT_INVALID_PARAMETER As Integer = 6
-        Private Const FT_LIST_BY_INDEX As Integer = &H40000000
-        Private Const FT_OPEN_BY_SERIAL_NUMBER As Integer = 1
 
         Public FT_Status As Integer
         Public FT_Handle As Integer
