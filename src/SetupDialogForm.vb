@@ -282,8 +282,6 @@ Public Class SetupDialogForm
             mot2 = 64
         ElseIf Direction2 = 0 Then
             mot2 = 128
-        ElseIf Direction2 = 0 Then
-            mot2 = -1
         End If
 
         Dim lpBytesWritten As Integer
